@@ -1,0 +1,151 @@
+Imports VideoOS.Platform.AccessControl.Plugin
+
+Namespace Managers
+Public Class CredentialHolderManager
+    Inherits ACCredentialHolderManager
+
+    Private _system As Plugin.ISystem
+    ''' <summary>
+    ''' Start and the two lookups take this lock. Stop and UpdateCredentialHolder change the
+    ''' dictionary without it.
+    ''' </summary>
+    Private ReadOnly _credentialCacheLock As New Threading.ReaderWriterLockSlim()
+    Private ReadOnly _credentialCache As New Dictionary(Of String, ACCredentialHolder)
+
+    Friend Sub New(system As Plugin.ISystem)
+        _system = system
+    End Sub
+
+    Public Sub Start(ByVal dtUsers As DataTable, ByVal dtDepartments As DataTable)
+        _credentialCacheLock.EnterWriteLock()
+        _credentialCache.Clear()
+        Try
+            For Each rowUser As DataRow In dtUsers.Rows
+                Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
+                ' Keys are "U" + RedBr, e.g. RedBr 42 gives "U42". A duplicate RedBr makes Add
+                ' throw and leaves the cache partly filled; Finally still releases the lock.
+                _credentialCache.Add(holder.Id, holder)
+            Next
+        Finally
+            _credentialCacheLock.ExitWriteLock()
+        End Try
+    End Sub
+
+    Public Function fnCredentialHolderFromRow(ByVal rowU As DataRow, ByVal dtDepartments As DataTable) As ACCredentialHolder
+        Dim Name = rowU("Name").ToString
+        Dim Photo As Drawing.Bitmap
+        If IsNothing(rowU("Foto")) OrElse IsDBNull(rowU("Foto")) = True Then
+            Photo = Nothing
+        Else
+            Dim mstream As New System.IO.MemoryStream(CType(rowU("Foto"), Byte()))
+            ' Copying into a new Bitmap means the image no longer depends on the memory stream.
+            ' GDI+ otherwise needs that stream kept open for the image's lifetime.
+            Photo = New Drawing.Bitmap(Drawing.Bitmap.FromStream(mstream))
+        End If
+        ' Rows.Find needs a primary key on dtDepartments. An unknown department leaves the name
+        ' empty.
+        Dim rowODJEL = dtDepartments.Rows.Find(CInt(rowU("Department")))
+        Dim Odjel = ""
+        If Not IsNothing(rowODJEL) Then
+            Odjel = rowODJEL("Name").ToString()
+        End If
+
+        Dim roles As New List(Of String)
+        roles.Add(rowU("Detail2").ToString)
+
+        Dim properti = New List(Of ACProperty)
+        ' Dates are shown in the current culture's short date format.
+        properti.Add(New ACProperty(Plugin.Util.Resources.Property_ValidFrom, CDate(rowU("Start")).ToShortDateString))
+        properti.Add(New ACProperty(Plugin.Util.Resources.Property_ValidTo, CDate(rowU("Stop")).ToShortDateString))
+        properti.Add(New ACProperty(Plugin.Util.Resources.Property_CardNr, rowU("ID").ToString))
+        properti.Add(New ACProperty(Plugin.Util.Resources.Department, Odjel))
+
+        Return New ACCredentialHolder("U" + rowU("RedBr").ToString, Name, roles, Photo, properti)
+
+
+    End Function
+
+    Public Sub [Stop]()
+        _credentialCache.Clear()
+    End Sub
+
+    Public Overrides Function GetCredentialHolder(credentialHolderId As String) As ACCredentialHolder
+        _credentialCacheLock.EnterReadLock()
+        Try
+            Dim credentialHolder As ACCredentialHolder = Nothing
+            _credentialCache.TryGetValue(credentialHolderId, credentialHolder)
+            Return credentialHolder
+        Finally
+            _credentialCacheLock.ExitReadLock()
+        End Try
+    End Function
+
+    Public Overrides Function SearchCredentialHolders(searchString As String, searchLimit As Integer) As ACCredentialHolderSearchResults
+        _credentialCacheLock.EnterReadLock()
+        Try
+            ' Every term must appear in the name, ignoring case. An empty search string yields no
+            ' terms, so every holder matches up to the limit.
+            Dim searchTerms As String() = searchString.Split(New String() {",", " "}, StringSplitOptions.RemoveEmptyEntries).[Select](Function(s) s.ToUpperInvariant()).ToArray()
+            Dim matchingUsers = _credentialCache.Values.
+                Where(Function(user) searchTerms.All(Function(s) user.Name.ToUpperInvariant().Contains(s))).
+                Take(searchLimit + 1)
+
+            Dim searchResults = matchingUsers.Select(Function(ch) New ACCredentialHolderSearchResult(ch.Id, ch.Name, ch.CredentialHolderRoles)).ToList()
+            Dim hasMoreMatches As Boolean = searchResults.Count = searchLimit + 1
+            If hasMoreMatches Then
+                searchResults.RemoveAt(searchResults.Count - 1)
+            End If
+            Return New ACCredentialHolderSearchResults(searchResults.ToArray(), hasMoreMatches)
+        Finally
+            _credentialCacheLock.ExitReadLock()
+        End Try
+    End Function
+
+    Public Overrides ReadOnly Property CredentialHolderSearchSupported As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property CredentialHolderImageOverrideEnabled As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+    Public Sub UpdateCredentialHolder(intUser As Integer, rowUser As DataRow, ByVal dtDepartments As DataTable, Nastan As Byte)
+        ' Nastan 2 replaces, 1 adds and 3 removes; any other value is ignored. In case 1, Add
+        ' throws if the key already exists.
+        If Nastan = 2 Then
+            Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
+            _credentialCache.Remove(usserKey)
+            Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
+            _credentialCache.Add(usserKey, holder)
+            FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
+        ElseIf Nastan = 1 Then
+            Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
+            Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
+            _credentialCache.Add(usserKey, holder)
+            FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
+        ElseIf Nastan = 3 Then
+            ' Removal uses intUser, not the row, so that case does not read rowUser.
+            Dim usserKey = String.Concat("U"c, intUser.ToString())
+            _credentialCache.Remove(usserKey)
+            FireCredentialHoldersInvalidated(New List(Of String) From {usserKey})
+        End If
+
+    End Sub
+
+    Public Sub Dispose()
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Protected Overridable Sub Dispose(disposing As Boolean)
+        If disposing Then
+            _credentialCacheLock.Dispose()
+        End If
+    End Sub
+
+End Class
+End Namespace
