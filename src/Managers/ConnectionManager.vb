@@ -75,7 +75,7 @@ Public Class ConnectionManager
         _system.CredentialHolderManager.Stop()
     End Sub
 
-    Private Function GetClientInstance() As Plugin.MELNEZO_Client
+    Friend Function GetClientInstance() As Plugin.MELNEZO_Client
         SyncLock _clientLock
             Return _MELNEZO_Client
         End SyncLock
@@ -203,23 +203,23 @@ Public Class ConnectionManager
 
             Dim monitor = GetClientInstance()
             If monitor Is Nothing Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.ClientInstanceIsNull)
+                Return New ACCommandResult(False, Resources.ClientInstanceIsNull)
             End If
             ' The command is refused unless gblnLoginDozvoli(8) is True.
             If monitor.gblnLoginDozvoli(8) = False Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.OperatorNoPermissionSystem)
+                Return New ACCommandResult(False, Resources.OperatorNoPermissionSystem)
             End If
 
             ' Drops the first character of the id, e.g. "D12" gives 12. A non-numeric remainder
             ' throws, and the Catch turns that into a failed result.
             Dim intDoorId = CInt(Right(doorId, Len(doorId) - 1))
             If monitor.glistNoControlDoors.Contains(intDoorId) Then
-                Dim strDoorName = Plugin.Util.Resources.UnknownDoor
+                Dim strDoorName = Resources.UnknownDoor
                 Dim door = _system.ConfigurationManager.LookupItem(Of Plugin.DoorItem)(doorId)
                 If door IsNot Nothing Then
                     strDoorName = door.Name
                 End If
-                Return New ACCommandResult(False, Plugin.Util.Resources.OperatorNoPermissionDoor + strDoorName)
+                Return New ACCommandResult(False, Resources.OperatorNoPermissionDoor + strDoorName)
             End If
 
             ' The buffer is shared and reused, so it is cleared first. Leftover bytes from an
@@ -231,14 +231,14 @@ Public Class ConnectionManager
             monitor.glistMessageForServer.Add(CByte(Mid(command, 8, 2)))
             monitor.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intDoorId))
             If Not monitor.fnSendCommandToServer Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.ErrorSendingDoorCommand)
+                Return New ACCommandResult(False, Resources.ErrorSendingDoorCommand)
             End If
 
 
             Return New ACCommandResult(True)
         Catch ex As Exception
             ACUtil.Log(True, "RenreRo", "Door command exception=" + ex.Message)
-            Return New ACCommandResult(False, Plugin.Util.Resources.ExecuteDoorCommandException + ex.Message)
+            Return New ACCommandResult(False, Resources.ExecuteDoorCommandException + ex.Message)
         End Try
     End Function
 
@@ -246,10 +246,10 @@ Public Class ConnectionManager
         Try
             Dim monitor = GetClientInstance()
             If monitor Is Nothing Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.ClientInstanceIsNull)
+                Return New ACCommandResult(False, Resources.ClientInstanceIsNull)
             End If
             If monitor.gblnLoginDozvoli(8) = False Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.OperatorNoPermissionSystem)
+                Return New ACCommandResult(False, Resources.OperatorNoPermissionSystem)
             End If
 
             ' Only the last character is taken, so just outputs 0 to 9 can be addressed. This
@@ -262,13 +262,13 @@ Public Class ConnectionManager
             ' handles it.
             Dim rowFO = monitor.gdtFO.Select("Controller = " + intCo + " AND FO = " + intFo).FirstOrDefault
             If IsNothing(rowFO) Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.OutputNotFound + intCo + "/" + intFo)
+                Return New ACCommandResult(False, Resources.OutputNotFound + intCo + "/" + intFo)
             End If
 
             Dim intRedBr = CInt(rowFO("RedBr"))
             ' Permission is checked by the row's RedBr, not by the controller and output numbers.
             If monitor.glistNoControlOutpus.Contains(intRedBr) Then
-                Return New ACCommandResult(False, Plugin.Util.Resources.OperatorNoPermissionOutput + rowFO("Name").ToString)
+                Return New ACCommandResult(False, Resources.OperatorNoPermissionOutput + rowFO("Name").ToString)
             End If
 
             monitor.glistMessageForServer.Clear()
@@ -282,7 +282,7 @@ Public Class ConnectionManager
             ElseIf command Like "Activate Output #" Then
                 monitor.glistMessageForServer.Add(CByte(&HF))
             Else
-                Return New ACCommandResult(False, Plugin.Util.Resources.UnknownCommand + command)
+                Return New ACCommandResult(False, Resources.UnknownCommand + command)
             End If
             monitor.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intRedBr))
             If Not monitor.fnSendCommandToServer Then
@@ -292,7 +292,7 @@ Public Class ConnectionManager
             Return New ACCommandResult(True)
         Catch ex As Exception
             ACUtil.Log(True, "RenreRo", "Output command exception=" + ex.Message)
-            Return New ACCommandResult(False, Plugin.Util.Resources.ExecuteOutputCommandException + ex.Message)
+            Return New ACCommandResult(False, Resources.ExecuteOutputCommandException + ex.Message)
         End Try
     End Function
 

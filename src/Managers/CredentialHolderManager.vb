@@ -55,10 +55,10 @@ Public Class CredentialHolderManager
 
         Dim properti = New List(Of ACProperty)
         ' Dates are shown in the current culture's short date format.
-        properti.Add(New ACProperty(Plugin.Util.Resources.Property_ValidFrom, CDate(rowU("Start")).ToShortDateString))
-        properti.Add(New ACProperty(Plugin.Util.Resources.Property_ValidTo, CDate(rowU("Stop")).ToShortDateString))
-        properti.Add(New ACProperty(Plugin.Util.Resources.Property_CardNr, rowU("ID").ToString))
-        properti.Add(New ACProperty(Plugin.Util.Resources.Department, Odjel))
+        properti.Add(New ACProperty(Resources.Property_ValidFrom, CDate(rowU("Start")).ToShortDateString))
+        properti.Add(New ACProperty(Resources.Property_ValidTo, CDate(rowU("Stop")).ToShortDateString))
+        properti.Add(New ACProperty(Resources.Property_CardNr, rowU("ID").ToString))
+        properti.Add(New ACProperty(Resources.Department, Odjel))
 
         Return New ACCredentialHolder("U" + rowU("RedBr").ToString, Name, roles, Photo, properti)
 

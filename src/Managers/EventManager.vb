@@ -29,20 +29,20 @@ Namespace Managers
                 ' it is.
                 Case ConnectionManager.ConnectionState.Connecting, ConnectionManager.ConnectionState.Reconnecting
                     eventName = "MELNEZO_SystemConnecting"
-                    state = My.Resources.Event_ServerConnecting
+                    state = Resources.Event_ServerConnecting
                 Case ConnectionManager.ConnectionState.Connected
                     eventName = "MELNEZO_SystemConnected"
-                    state = My.Resources.Event_ServerConnected
+                    state = Resources.Event_ServerConnected
                     _system.StateManager.SetServerOnline(_system.ConfigurationManager.ServerItem)
                 Case ConnectionManager.ConnectionState.Disconnected
                     eventName = "MELNEZO_SystemDisconnected"
-                    state = My.Resources.Event_ServerDisconnected
+                    state = Resources.Event_ServerDisconnected
                     _system.StateManager.SetServerOffline(_system.ConfigurationManager.ServerItem)
                 ' Disconnecting and Shutdown are reported exactly like Disconnected.
                 ' SetServerOffline also takes every controller and its doors offline.
                 Case ConnectionManager.ConnectionState.Disconnecting, ConnectionManager.ConnectionState.Shutdown
                     eventName = "MELNEZO_SystemDisconnected"
-                    state = My.Resources.Event_ServerDisconnected
+                    state = Resources.Event_ServerDisconnected
                     _system.StateManager.SetServerOffline(_system.ConfigurationManager.ServerItem)
             End Select
 
@@ -144,7 +144,7 @@ Namespace Managers
             End Select
             ' The text comes from the resource key "Event" plus the code, so 129 gives "Event129".
             ' A missing key yields Nothing.
-            state = My.Resources.ResourceManager.GetString("Event" & EventID.ToString)
+            state = Resources.ResourceManager.GetString("Event" & EventID.ToString)
             ' StateManager is told only when one of these four values differs. The event below is
             ' raised even when nothing changed.
             IstiIn = (trenutnoStr = d.State.ToString) AndAlso (trenutnoAlarmInd = d.AlarmState.ToString) _
@@ -188,12 +188,12 @@ Namespace Managers
             If Not CardID = 0 Then
                 EventProperty.AddRange(New VideoOS.Platform.AccessControl.Plugin.ACProperty() _
             {
-                New VideoOS.Platform.AccessControl.Plugin.ACProperty(My.Resources.Property_CardNr, CardID.ToString()),
-                New VideoOS.Platform.AccessControl.Plugin.ACProperty(My.Resources.Property_Card, String.Empty)
+                New VideoOS.Platform.AccessControl.Plugin.ACProperty(Resources.Property_CardNr, CardID.ToString()),
+                New VideoOS.Platform.AccessControl.Plugin.ACProperty(Resources.Property_Card, String.Empty)
             })
             End If
 
-            state = My.Resources.ResourceManager.GetString("Event" & EventID.ToString)
+            state = Resources.ResourceManager.GetString("Event" & EventID.ToString)
             eventName = "Event" & EventID.ToString()
             message = "R" & Reader.ToString
             ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), eventName, message, Vreme, state, requestData, Triggeri, Sources, EventProperty)
@@ -233,7 +233,7 @@ Namespace Managers
             Dim eventName As String = "Event" & EventID.ToString() & InputNumber.ToString()
             ' If the resource key is missing, the & operator treats Nothing as empty, so the text
             ' is just " - " followed by the input name.
-            state = My.Resources.ResourceManager.GetString(eventName) & " - " & InputName
+            state = Resources.ResourceManager.GetString(eventName) & " - " & InputName
 
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), eventName, message, Vreme, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
             Dim evList = New List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
@@ -255,7 +255,7 @@ Namespace Managers
             message = cont.Id
 
             Dim eventName As String = "Event" & EventID.ToString()
-            state = My.Resources.ResourceManager.GetString(eventName)
+            state = Resources.ResourceManager.GetString(eventName)
 
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), eventName, message, Vreme, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
             Dim evList = New List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
@@ -273,7 +273,7 @@ Namespace Managers
             If cont Is Nothing Then Return
 
             Dim eventName As String = "Event" & EventID.ToString()
-            state = My.Resources.ResourceManager.GetString(eventName)
+            state = Resources.ResourceManager.GetString(eventName)
 
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), eventName, message, Vreme, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
             Dim evList = New List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
@@ -289,7 +289,7 @@ Namespace Managers
             Dim eventName As String
             Dim state As String
 
-            state = My.Resources.ResourceManager.GetString("Event" & EventID.ToString)
+            state = Resources.ResourceManager.GetString("Event" & EventID.ToString)
             eventName = "Event" & EventID.ToString()
             message = "R" & Reader.ToString
 
@@ -309,7 +309,7 @@ Namespace Managers
             If cont Is Nothing Then Return
 
             Dim eventName As String = "Event" & EventID.ToString()
-            state = My.Resources.ResourceManager.GetString(eventName)
+            state = Resources.ResourceManager.GetString(eventName)
 
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), eventName, message, Vreme, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
             Dim evList = New List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
@@ -324,7 +324,7 @@ Namespace Managers
             Dim message = _system.ConfigurationManager.ServerItem.Id
             Dim state As String
 
-            state = My.Resources.SystemConfigurationChanged
+            state = Resources.SystemConfigurationChanged
 
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), "SystemConfigurationChanged", message, DateTime.UtcNow, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
             Dim evList = New List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
@@ -350,12 +350,12 @@ Namespace Managers
             Select Case EventID
                 Case 31 ' veza sa door controllerom prekinuta
                     _system.StateManager.SetDoorControllerOffline(cont)
-                    state = My.Resources.Event41001
+                    state = Resources.Event41001
                     evName = "Event41001"
 
                 Case 30 ' veza sa door controllerom uspostavljena
                     _system.StateManager.SetDoorControllerOnline(cont)
-                    state = My.Resources.Event41002
+                    state = Resources.Event41002
                     evName = "Event41002"
                 Case Else
                     Return
@@ -381,13 +381,13 @@ Namespace Managers
                 Case &H55 ' sve pali
 
                     evName = "HardwareCommunicationStarted"
-                    state = My.Resources.HardwareCommunicationStarted
+                    state = Resources.HardwareCommunicationStarted
                     _system.StateManager.SetServerOnline(_system.ConfigurationManager.ServerItem)
 
                 Case Else 'sve ugasi
 
                     evName = "HardwareCommunicationStopped"
-                    state = My.Resources.HardwareCommunicationStopped
+                    state = Resources.HardwareCommunicationStopped
                     _system.StateManager.SetServerOffline(_system.ConfigurationManager.ServerItem)
             End Select
             Dim ev = New VideoOS.Platform.AccessControl.Plugin.ACEvent(Guid.NewGuid().ToString(), evName, message, DateTime.UtcNow, state, Nothing, Nothing, Nothing, Plugin.Properties.Empty)
