@@ -81,11 +81,12 @@ Namespace Plugin
         End Sub
 
         ''' <summary>
-        ''' Stops the event polling thread.
+        ''' Stops the event polling thread, logs out and closes both connections.
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             _isStopped = True
             _eventPollingThread.Join()
+            subDisconnect()
         End Sub
 
         ''' <summary>
@@ -759,8 +760,8 @@ Namespace Plugin
                                             soDoor.AlarmState = DoorAlarmState.Normal
                                     End Select
 
+                                    _system.StateManager.DoorStatusChanged(soDoor)
                                 End If
-                                _system.StateManager.DoorStatusChanged(soDoor)
                                 intIndex += 7
 
                             Next
