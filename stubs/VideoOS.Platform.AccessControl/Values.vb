@@ -1,5 +1,6 @@
 ' Stand-in for the host's access-control plug-in SDK: the values that pass between the host and a
-' plug-in. Each keeps what its constructor is given.
+' plug-in. Each keeps, of what its constructor is given, what a caller reads; the host would use
+' the rest (icons, categories, tool tips and the like) for its own display.
 Imports System.Drawing
 
 Namespace Plugin
@@ -18,21 +19,11 @@ Namespace Plugin
         Public ReadOnly Property Key As String
         Public ReadOnly Property DisplayName As String
         Public ReadOnly Property DefaultValue As String
-        Public ReadOnly Property Group As Integer
-        Public ReadOnly Property IsReadOnly As Boolean
-        Public ReadOnly Property ToolTip As String
-        Public ReadOnly Property TypeName As String
-        Public ReadOnly Property TypeProperties As IEnumerable(Of ACProperty)
 
         Public Sub New(key As String, displayName As String, defaultValue As String, group As Integer, isReadOnly As Boolean, toolTip As String, typeName As String, typeProperties As IEnumerable(Of ACProperty))
             Me.Key = key
             Me.DisplayName = displayName
             Me.DefaultValue = defaultValue
-            Me.Group = group
-            Me.IsReadOnly = isReadOnly
-            Me.ToolTip = toolTip
-            Me.TypeName = typeName
-            Me.TypeProperties = typeProperties
         End Sub
     End Class
 
@@ -66,14 +57,10 @@ Namespace Plugin
     Public Class ACState
         Public ReadOnly Property Id As String
         Public ReadOnly Property StateTypeIds As IEnumerable(Of String)
-        Public ReadOnly Property IconKey As String
-        Public ReadOnly Property Properties As IEnumerable(Of ACProperty)
 
         Public Sub New(id As String, stateTypeIds As IEnumerable(Of String), iconKey As String, properties As IEnumerable(Of ACProperty))
             Me.Id = id
             Me.StateTypeIds = stateTypeIds
-            Me.IconKey = iconKey
-            Me.Properties = properties
         End Sub
     End Class
 
@@ -84,9 +71,7 @@ Namespace Plugin
         Public ReadOnly Property SourceId As String
         Public ReadOnly Property Time As DateTime
         Public ReadOnly Property Message As String
-        Public ReadOnly Property RequestData As String
         Public ReadOnly Property TriggerIds As IEnumerable(Of String)
-        Public ReadOnly Property RelatedIds As IEnumerable(Of String)
         Public ReadOnly Property Properties As IEnumerable(Of ACProperty)
 
         Public Sub New(id As String, eventTypeId As String, sourceId As String, time As DateTime, message As String, requestData As String, triggerIds As IEnumerable(Of String), relatedIds As IEnumerable(Of String), properties As IEnumerable(Of ACProperty))
@@ -95,9 +80,7 @@ Namespace Plugin
             Me.SourceId = sourceId
             Me.Time = time
             Me.Message = message
-            Me.RequestData = requestData
             Me.TriggerIds = triggerIds
-            Me.RelatedIds = relatedIds
             Me.Properties = properties
         End Sub
     End Class
@@ -169,20 +152,14 @@ Namespace Plugin
 End Namespace
 
 Namespace Elements
-    ''' <summary>An event, state or command type: id, display name, icon, properties and categories.</summary>
+    ''' <summary>An event, state or command type, known by its id and display name.</summary>
     Public MustInherit Class ACTypeBase
         Public ReadOnly Property Id As String
         Public ReadOnly Property Name As String
-        Public ReadOnly Property IconKey As String
-        Public ReadOnly Property Properties As IEnumerable(Of Plugin.ACProperty)
-        Public ReadOnly Property Categories As IEnumerable(Of String)
 
         Protected Sub New(id As String, name As String, iconKey As String, properties As IEnumerable(Of Plugin.ACProperty), categories As IEnumerable(Of String))
             Me.Id = id
             Me.Name = name
-            Me.IconKey = iconKey
-            Me.Properties = properties
-            Me.Categories = categories
         End Sub
     End Class
 
@@ -202,11 +179,8 @@ Namespace Elements
 
     Public Class ACCommandType
         Inherits ACTypeBase
-        Public ReadOnly Property SortOrder As Integer
-
         Public Sub New(id As String, name As String, iconKey As String, properties As IEnumerable(Of Plugin.ACProperty), categories As IEnumerable(Of String), sortOrder As Integer)
             MyBase.New(id, name, iconKey, properties, categories)
-            Me.SortOrder = sortOrder
         End Sub
     End Class
 
@@ -214,7 +188,6 @@ Namespace Elements
     Public Class ACElementType
         Public ReadOnly Property Id As String
         Public ReadOnly Property Name As String
-        Public ReadOnly Property IconKey As String
         Public ReadOnly Property EventTypes As IEnumerable(Of ACEventType)
         Public ReadOnly Property StateTypes As IEnumerable(Of ACStateType)
         Public ReadOnly Property CommandTypes As IEnumerable(Of ACCommandType)
@@ -222,33 +195,24 @@ Namespace Elements
         Public Sub New(id As String, name As String, iconKey As String, eventTypes As IEnumerable(Of ACEventType), stateTypes As IEnumerable(Of ACStateType), commandTypes As IEnumerable(Of ACCommandType))
             Me.Id = id
             Me.Name = name
-            Me.IconKey = iconKey
             Me.EventTypes = eventTypes
             Me.StateTypes = stateTypes
             Me.CommandTypes = commandTypes
         End Sub
     End Class
 
-    ''' <summary>One item of the tree. Empty type id lists mean all of the element type's.</summary>
+    ''' <summary>One item of the tree, under the item whose id is ParentId.</summary>
     Public Class ACElement
         Public ReadOnly Property Id As String
         Public ReadOnly Property Name As String
         Public ReadOnly Property ElementTypeId As String
         Public ReadOnly Property ParentId As String
-        Public ReadOnly Property IconKey As String
-        Public ReadOnly Property EventTypeIds As IEnumerable(Of String)
-        Public ReadOnly Property StateTypeIds As IEnumerable(Of String)
-        Public ReadOnly Property CommandTypeIds As IEnumerable(Of String)
 
         Public Sub New(id As String, name As String, elementTypeId As String, parentId As String, iconKey As String, eventTypeIds As IEnumerable(Of String), stateTypeIds As IEnumerable(Of String), commandTypeIds As IEnumerable(Of String))
             Me.Id = id
             Me.Name = name
             Me.ElementTypeId = elementTypeId
             Me.ParentId = parentId
-            Me.IconKey = iconKey
-            Me.EventTypeIds = eventTypeIds
-            Me.StateTypeIds = stateTypeIds
-            Me.CommandTypeIds = commandTypeIds
         End Sub
     End Class
 End Namespace
