@@ -879,6 +879,25 @@ Namespace Plugin
         End Function
 
         ''' <summary>
+        ''' Lets BinaryFormatter make only the types that a server's DataTable or row item array
+        ''' holds. Any other type in the server's data makes Deserialize throw.
+        ''' </summary>
+        Private Class ServerDataBinder
+            Inherits Runtime.Serialization.SerializationBinder
+
+            Private Shared ReadOnly AllowedTypes As Type() = {GetType(DataTable), GetType(SerializationFormat), GetType(MappingType), GetType(DataSetDateTime),
+                GetType(PropertyCollection), GetType(Version), GetType(Collections.ArrayList), GetType(Collections.BitArray), GetType(Collections.Hashtable),
+                Type.GetType("System.UnitySerializationHolder")}
+
+            Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+                Dim strAssembly = New Reflection.AssemblyName(assemblyName).Name
+                Dim allowed = AllowedTypes.FirstOrDefault(Function(t) t.FullName = typeName AndAlso t.Assembly.GetName().Name = strAssembly)
+                If allowed Is Nothing Then Throw New Runtime.Serialization.SerializationException(typeName)
+                Return allowed
+            End Function
+        End Class
+
+        ''' <summary>
         ''' DeCompress and DeSerialize Binary to DataTable
         ''' </summary>
         ''' <returns>DataTable</returns>
@@ -898,6 +917,7 @@ Namespace Plugin
 
                     Dim bformatter As BinaryFormatter
                     bformatter = New BinaryFormatter()
+                    bformatter.Binder = New ServerDataBinder()
                     streamDeCompressed.Position = 0
                     dtTabela = bformatter.Deserialize(streamDeCompressed)
 
@@ -936,6 +956,7 @@ Namespace Plugin
 
                     Dim bformatter As BinaryFormatter
                     bformatter = New BinaryFormatter()
+                    bformatter.Binder = New ServerDataBinder()
                     streamDeCompressed.Position = 0
                     drTabela.ItemArray = bformatter.Deserialize(streamDeCompressed)
 

@@ -31,7 +31,32 @@ Public Class JobTests
         Dim door = _host.Configuration.LookupItem(Of DoorItem)("D3")
         Assert.Equal("C2", door.Parent.Id)
         Assert.Equal("R4", door.Children.Single().Id)
+
+        ' A table or row message that holds another type is not deserialized.
+        Dim client As New MELNEZO_Client(Nothing, "", 0)
+        Assert.Null(client.fnDeSerializeAndDeCompressDATATABLE(Zipped(New DeserializedProbe())))
+        Assert.Null(client.fnDeSerializeAndDeCompressDATAROW(Zipped(New Object() {1, New DeserializedProbe()}), New DataTable()))
+        Assert.False(DeserializedProbe.Made)
     End Sub
+
+    Private Shared Function Zipped(graph As Object) As Byte()
+        Using data As New IO.MemoryStream()
+            Using zip As New IO.Compression.GZipStream(data, IO.Compression.CompressionMode.Compress)
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(zip, graph)
+            End Using
+            Return data.ToArray()
+        End Using
+    End Function
+
+    <Serializable>
+    Public Class DeserializedProbe
+        Friend Shared Made As Boolean
+
+        <Runtime.Serialization.OnDeserialized>
+        Private Sub Deserialized(context As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
 
     <Fact>
     Public Sub GetStates_gives_the_states_of_the_status_answer()
