@@ -82,6 +82,9 @@ Public Class ConnectionManager
     End Function
     Private Sub ChangeState(newState As ConnectionState)
         SyncLock _stateLock
+            ' Only Connect leaves Shutdown, so a worker or client that read an earlier state can't
+            ' undo a Disconnect that is waiting for the worker to end.
+            If _connectionState = ConnectionState.Shutdown AndAlso newState <> ConnectionState.Connecting Then Return
             Debug.WriteLine("MELNEZO ConnectionManager state change " + _connectionState.ToString() + " -> " + newState.ToString())
 
             _connectionState = newState

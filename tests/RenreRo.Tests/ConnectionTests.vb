@@ -12,6 +12,14 @@ Public Class ConnectionTests
             host.System.ConnectionManager.Disconnect()
             server.WaitForOutput("logout admin")
             Assert.Equal(Resources.ClientInstanceIsNull, host.System.CommandManager.ExecuteCommand("D1", "Command12").Message)
+
+            ' Disconnect while the worker is logging in ends the worker and its client too.
+            Dim connecting As New Threading.ManualResetEventSlim()
+            AddHandler host.System.EventManager.EventsOccurred, Sub(sender, events) If events.Any(Function(e) e.EventTypeId = "MELNEZO_SystemConnecting") Then connecting.Set()
+            host.System.ConnectionManager.Connect()
+            Assert.True(connecting.Wait(10000))
+            Assert.True(Threading.Tasks.Task.Run(AddressOf host.System.ConnectionManager.Disconnect).Wait(20000), "Disconnect did not return")
+            Assert.Equal(Resources.ClientInstanceIsNull, host.System.CommandManager.ExecuteCommand("D1", "Command12").Message)
         End Using
     End Sub
 
