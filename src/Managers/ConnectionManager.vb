@@ -179,6 +179,7 @@ Public Class ConnectionManager
                 _MELNEZO_Client = monitor
                 Return True
             End If
+            monitor.Dispose()
         Catch exception As Exception
             ACUtil.Log(True, "RenreRo", exception.Message)
         End Try

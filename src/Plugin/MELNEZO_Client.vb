@@ -85,7 +85,7 @@ Namespace Plugin
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
             _isStopped = True
-            _eventPollingThread.Join()
+            If _eventPollingThread IsNot Nothing Then _eventPollingThread.Join()
             subDisconnect()
         End Sub
 

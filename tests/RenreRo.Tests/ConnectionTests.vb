@@ -34,6 +34,23 @@ Public Class ConnectionTests
     End Sub
 
     <Fact>
+    Public Sub A_failed_login_closes_its_connection()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        ' The client's Connect fails on an answer that is no frame, and the worker drops the client.
+        Using host = HostSide.Connecting(CType(listener.LocalEndpoint, Net.IPEndPoint).Port, "admin", "admin123"), accepted = listener.AcceptTcpClient()
+            listener.Stop()
+            accepted.ReceiveTimeout = 10000
+            Dim stream = accepted.GetStream()
+            Dim buffer(4095) As Byte
+            stream.Read(buffer, 0, buffer.Length)
+            stream.Write(New Byte(4) {}, 0, 5)
+            While stream.Read(buffer, 0, buffer.Length) > 0
+            End While
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Reconnects_when_the_server_goes_silent()
         Dim first As New StandInServer()
         Dim port = first.Server.Port
