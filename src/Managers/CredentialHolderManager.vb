@@ -6,8 +6,7 @@ Public Class CredentialHolderManager
 
     Private _system As Plugin.ISystem
     ''' <summary>
-    ''' Start and the two lookups take this lock. Stop and UpdateCredentialHolder change the
-    ''' dictionary without it.
+    ''' Every change to the dictionary and every lookup in it takes this lock.
     ''' </summary>
     Private ReadOnly _credentialCacheLock As New Threading.ReaderWriterLockSlim()
     Private ReadOnly _credentialCache As New Dictionary(Of String, ACCredentialHolder)
@@ -37,10 +36,11 @@ Public Class CredentialHolderManager
         If IsNothing(rowU("Foto")) OrElse IsDBNull(rowU("Foto")) = True Then
             Photo = Nothing
         Else
-            Dim mstream As New System.IO.MemoryStream(CType(rowU("Foto"), Byte()))
             ' Copying into a new Bitmap means the image no longer depends on the memory stream.
             ' GDI+ otherwise needs that stream kept open for the image's lifetime.
-            Photo = New Drawing.Bitmap(Drawing.Bitmap.FromStream(mstream))
+            Using mstream As New System.IO.MemoryStream(CType(rowU("Foto"), Byte())), image = Drawing.Bitmap.FromStream(mstream)
+                Photo = New Drawing.Bitmap(image)
+            End Using
         End If
         ' Rows.Find needs a primary key on dtDepartments. An unknown department leaves the name
         ' empty.
@@ -66,7 +66,12 @@ Public Class CredentialHolderManager
     End Function
 
     Public Sub [Stop]()
-        _credentialCache.Clear()
+        _credentialCacheLock.EnterWriteLock()
+        Try
+            _credentialCache.Clear()
+        Finally
+            _credentialCacheLock.ExitWriteLock()
+        End Try
     End Sub
 
     Public Overrides Function GetCredentialHolder(credentialHolderId As String) As ACCredentialHolder
@@ -118,19 +123,35 @@ Public Class CredentialHolderManager
         ' throws if the key already exists.
         If Nastan = 2 Then
             Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
-            _credentialCache.Remove(usserKey)
-            Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
-            _credentialCache.Add(usserKey, holder)
+            Dim holder As ACCredentialHolder
+            _credentialCacheLock.EnterWriteLock()
+            Try
+                _credentialCache.Remove(usserKey)
+                holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
+                _credentialCache.Add(usserKey, holder)
+            Finally
+                _credentialCacheLock.ExitWriteLock()
+            End Try
             FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
         ElseIf Nastan = 1 Then
             Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
             Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
-            _credentialCache.Add(usserKey, holder)
+            _credentialCacheLock.EnterWriteLock()
+            Try
+                _credentialCache.Add(usserKey, holder)
+            Finally
+                _credentialCacheLock.ExitWriteLock()
+            End Try
             FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
         ElseIf Nastan = 3 Then
             ' Removal uses intUser, not the row, so that case does not read rowUser.
             Dim usserKey = String.Concat("U"c, intUser.ToString())
-            _credentialCache.Remove(usserKey)
+            _credentialCacheLock.EnterWriteLock()
+            Try
+                _credentialCache.Remove(usserKey)
+            Finally
+                _credentialCacheLock.ExitWriteLock()
+            End Try
             FireCredentialHoldersInvalidated(New List(Of String) From {usserKey})
         End If
 
