@@ -186,7 +186,7 @@ Namespace Plugin
                 Case DoorPhysicalState.Closed
                     Return "DoorClosed"
                 Case DoorPhysicalState.Fault
-                    Return "DoorClosed"
+                    Return "Unknown"
                 Case Else
                     'Unknown
                     Return "Unknown"

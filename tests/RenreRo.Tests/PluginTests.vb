@@ -80,6 +80,8 @@ Public Class PluginTests
         Assert.Equal({"ServerConnectionFailed"}, states(0).StateTypeIds)
         Assert.Equal({"DoorControllerConnectionFailed"}, states(1).StateTypeIds)
         Assert.Equal({"DoorLockStateUnknown", "Unknown"}, states(2).StateTypeIds)
+        door.State = DoorPhysicalState.Fault
+        Assert.Equal({"DoorLockStateUnknown", "Unknown"}, host.System.StateManager.GetStates({"D1"}).Single().StateTypeIds)
 
         host.System.Close()
         Assert.Null(items.LookupItem(Of DoorItem)("D1"))
