@@ -138,6 +138,7 @@ Public Class ConnectionManager
                         ChangeState(ConnectionState.Disconnected)
                         Exit Select
                     Case ConnectionState.Reconnecting
+                        InternalDisconnect()
                         If (ConnectToServer()) Then
                             ChangeState(ConnectionState.Connected)
                         Else

@@ -76,9 +76,9 @@ Namespace Plugin
                 states.Add(GetDoorMode(Mode))
                 states.Add(GetDoorPhysicalState(State))
 
-                ' With Warning set, an alarm entry is added whatever AlarmState holds. Without
-                ' Warning, only a non-Normal alarm adds one.
-                If Warning Then
+                ' Only a non-Normal alarm adds an entry, whether Warning is set or not; Warning
+                ' can outlast its alarm when the status answer clears AlarmState alone.
+                If Warning AndAlso AlarmState <> DoorAlarmState.Normal Then
                     states.Add(GetDoorAlarmState(AlarmState))
                 Else
                     If AlarmState <> DoorAlarmState.Normal Then

@@ -166,7 +166,7 @@ Namespace Plugin
                         _configurationManager.Address = property1.Value
                     Case "ACPort"
                         Dim prt As Integer = _configurationManager.Port
-                        Int32.TryParse(property1.Value, prt)
+                        If Not Int32.TryParse(property1.Value, prt) Then prt = _configurationManager.Port
                         _configurationManager.Port = prt
                     Case "ACUser"
                         _configurationManager.AdminUser = property1.Value 
@@ -176,7 +176,7 @@ Namespace Plugin
                     ' exists only in the plug-in's ValidateProperties.
                     Case "ACEventPollingPeriod"
                         Dim per As Integer = _configurationManager.EventPollingPeriodMs
-                        Int32.TryParse(property1.Value, per)
+                        If Not Int32.TryParse(property1.Value, per) Then per = _configurationManager.EventPollingPeriodMs
                         _configurationManager.EventPollingPeriodMs = per
                 End Select
 			Next

@@ -1182,6 +1182,7 @@ Namespace Plugin
                 Loop Until tcpclientEvents.Connected OrElse Now.Ticks > lngConnectTimer
 
                 If Not tcpclientEvents.Connected Then
+                    tcpclientEvents.Close()
                     tcpclientEvents = Nothing
                     Return False
                 End If
@@ -1319,6 +1320,7 @@ Namespace Plugin
                 Loop Until tcpClientLargeData.Connected OrElse Now.Ticks > lngConnectTimer
 
                 If Not tcpClientLargeData.Connected Then
+                    tcpClientLargeData.Close()
                     tcpClientLargeData = Nothing
                     Return False
                 End If
