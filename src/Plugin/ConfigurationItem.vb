@@ -10,12 +10,12 @@ Namespace Plugin
         ''' <summary>
         ''' Initializes a new instance of the <see cref="ConfigurationItem"/> class.
         ''' </summary>
-        ''' <param name="id__1">The item Id.</param>
-        ''' <param name="name__2">The item display name.</param>
-        Friend Sub New(id__1 As String, name__2 As String)
+        ''' <param name="id">The item Id.</param>
+        ''' <param name="name">The item display name.</param>
+        Friend Sub New(id As String, name As String)
             ' Id and Name can only be set here, so they stay fixed for the item's lifetime.
-            Id = id__1
-            Name = name__2
+            Me.Id = id
+            Me.Name = name
         End Sub
 
         ''' <summary>
@@ -76,12 +76,12 @@ Namespace Plugin
         ''' </summary>
         ''' <param name="id">The item Id.</param>
         ''' <param name="name">The item display name.</param>
-        ''' <param name="parent__1">The parent item or null if root item.</param>
-        Friend Sub New(id As String, name As String, parent__1 As TParent)
+        ''' <param name="parent">The parent item or null if root item.</param>
+        Friend Sub New(id As String, name As String, parent As TParent)
             MyBase.New(id, name)
             ' Parent is fixed after construction, so moving an item in the hierarchy needs a new
             ' item.
-            Me.Parent = parent__1
+            Me.Parent = parent
             ' Children starts empty and never becomes Nothing. The list reference is fixed, but
             ' its contents can be changed through the getter.
             Me.Children = New List(Of TChild)()
