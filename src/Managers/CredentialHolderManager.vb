@@ -90,7 +90,7 @@ Public Class CredentialHolderManager
         Try
             ' Every term must appear in the name, ignoring case. An empty search string yields no
             ' terms, so every holder matches up to the limit.
-            Dim searchTerms As String() = searchString.Split(New String() {",", " "}, StringSplitOptions.RemoveEmptyEntries).[Select](Function(s) s.ToUpperInvariant()).ToArray()
+            Dim searchTerms As String() = searchString.Split(New String() {",", " "}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) s.ToUpperInvariant()).ToArray()
             Dim matchingUsers = _credentialCache.Values.
                 Where(Function(user) searchTerms.All(Function(s) user.Name.ToUpperInvariant().Contains(s))).
                 Take(searchLimit + 1)

@@ -19,7 +19,7 @@ Namespace Managers
         ''' ToArray runs all the lookups once, at call time.
         ''' </summary>
         Public Overrides Function GetStates(ByVal operationableInstanceIds As IEnumerable(Of String)) As IEnumerable(Of VideoOS.Platform.AccessControl.Plugin.ACState)
-            Return operationableInstanceIds.[Select](Function(id) _system.ConfigurationManager.LookupItem(Of Plugin.ConfigurationItem)(id)).Where(Function(item) item IsNot Nothing).[Select](Function(item) item.Status).ToArray()
+            Return operationableInstanceIds.Select(Function(id) _system.ConfigurationManager.LookupItem(Of Plugin.ConfigurationItem)(id)).Where(Function(item) item IsNot Nothing).Select(Function(item) item.Status).ToArray()
         End Function
 
         Friend Sub DoorStatusChanged(ByVal Door As Plugin.DoorItem)
@@ -82,7 +82,7 @@ Namespace Managers
                 doorController.Status
             }
 
-            states.AddRange(doorController.Children.[Select](Function(door) door.Status))
+            states.AddRange(doorController.Children.Select(Function(door) door.Status))
             FireStatesChanged(states)
 
             VideoOS.Platform.AccessControl.Plugin.ACUtil.Log(False, "RenreRoStateManager",

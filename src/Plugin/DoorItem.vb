@@ -206,7 +206,7 @@ Namespace Plugin
                     Return "DoorOpenTooLong"
                 Case Else
                     'DoorAlarmState.Normal
-                    Return [String].Empty
+                    Return String.Empty
             End Select
         End Function
 

@@ -54,7 +54,7 @@ Namespace Plugin
         ''' <value>The version</value>
         Public Overrides ReadOnly Property Version As Version
             Get
-                Return Me.[GetType]().Assembly.GetName().Version
+                Return Me.GetType().Assembly.GetName().Version
             End Get
         End Property
 
@@ -64,7 +64,7 @@ Namespace Plugin
         ''' <value>A textual representation of the version</value>
         Public Overrides ReadOnly Property VersionText As String
             Get
-                Return Me.[GetType]().Assembly.GetName().Version.ToString()
+                Return Me.GetType().Assembly.GetName().Version.ToString()
             End Get
         End Property
 
@@ -130,7 +130,7 @@ Namespace Plugin
                     Select Case property1.Key
                         Case "ACAddress", "ACUser", "ACPassword"
                             ' Whitespace-only values count as empty, so "  " is rejected like "".
-                            If [String].IsNullOrWhiteSpace(property1.Value) Then
+                            If String.IsNullOrWhiteSpace(property1.Value) Then
                                 Return New ACPropertyValidationResult(property1.Key, definitionToValidate.DisplayName & Resources.EmptyUserNameMessage)
                             End If
                         Case "ACEventPollingPeriod"
