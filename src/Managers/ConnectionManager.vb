@@ -172,15 +172,15 @@ Public Class ConnectionManager
 
     Private Function ConnectToServer() As Boolean
         Try
-            Dim monitor As Plugin.MELNEZO_Client
+            Dim client As Plugin.MELNEZO_Client
             ' If CreateClient returns Nothing, the Connect call below throws. The Catch logs it
             ' and returns False, so the worker retries on the next pass.
-            monitor = CreateClient()
-            If monitor.Connect(_system.ConfigurationManager.AdminUser, _system.ConfigurationManager.AdminPassword) Then
-                _MELNEZO_Client = monitor
+            client = CreateClient()
+            If client.Connect(_system.ConfigurationManager.AdminUser, _system.ConfigurationManager.AdminPassword) Then
+                _MELNEZO_Client = client
                 Return True
             End If
-            monitor.Dispose()
+            client.Dispose()
         Catch exception As Exception
             ACUtil.Log(True, "RenreRo", exception.Message)
         End Try
@@ -206,19 +206,19 @@ Public Class ConnectionManager
     Friend Function ExecuteDoorCommand(doorId As String, command As String) As ACCommandResult
         Try
 
-            Dim monitor = GetClientInstance()
-            If monitor Is Nothing Then
+            Dim client = GetClientInstance()
+            If client Is Nothing Then
                 Return New ACCommandResult(False, Resources.ClientInstanceIsNull)
             End If
             ' The command is refused unless gblnLoginDozvoli(8) is True.
-            If monitor.gblnLoginDozvoli(8) = False Then
+            If client.gblnLoginDozvoli(8) = False Then
                 Return New ACCommandResult(False, Resources.OperatorNoPermissionSystem)
             End If
 
             ' Drops the first character of the id, e.g. "D12" gives 12. A non-numeric remainder
             ' throws, and the Catch turns that into a failed result.
             Dim intDoorId = CInt(Right(doorId, Len(doorId) - 1))
-            If monitor.glistNoControlDoors.Contains(intDoorId) Then
+            If client.glistNoControlDoors.Contains(intDoorId) Then
                 Dim strDoorName = Resources.UnknownDoor
                 Dim door = _system.ConfigurationManager.LookupItem(Of Plugin.DoorItem)(doorId)
                 If door IsNot Nothing Then
@@ -229,13 +229,13 @@ Public Class ConnectionManager
 
             ' The buffer is shared and reused, so it is cleared first. Leftover bytes from an
             ' earlier or abandoned command are never sent.
-            monitor.glistMessageForServer.Clear()
-            monitor.glistMessageForServer.Add(&H3)
+            client.glistMessageForServer.Clear()
+            client.glistMessageForServer.Add(&H3)
             ' Characters 8 and 9 of the command are parsed as the command byte. The message is 1 +
             ' 1 + 4 = 6 bytes, with the door id in the machine's byte order.
-            monitor.glistMessageForServer.Add(CByte(Mid(command, 8, 2)))
-            monitor.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intDoorId))
-            If Not monitor.fnSendCommandToServer Then
+            client.glistMessageForServer.Add(CByte(Mid(command, 8, 2)))
+            client.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intDoorId))
+            If Not client.fnSendCommandToServer Then
                 Return New ACCommandResult(False, Resources.ErrorSendingDoorCommand)
             End If
 
@@ -249,11 +249,11 @@ Public Class ConnectionManager
 
     Friend Function ExecuteOutputCommand(ControllerId As String, command As String) As ACCommandResult
         Try
-            Dim monitor = GetClientInstance()
-            If monitor Is Nothing Then
+            Dim client = GetClientInstance()
+            If client Is Nothing Then
                 Return New ACCommandResult(False, Resources.ClientInstanceIsNull)
             End If
-            If monitor.gblnLoginDozvoli(8) = False Then
+            If client.gblnLoginDozvoli(8) = False Then
                 Return New ACCommandResult(False, Resources.OperatorNoPermissionSystem)
             End If
 
@@ -265,32 +265,32 @@ Public Class ConnectionManager
             ' For example, ControllerId "C3" with "Enable Output 2" gives the filter "Controller =
             ' 3 AND FO = 2". Values that are not numeric make the filter throw, and the Catch
             ' handles it.
-            Dim rowFO = monitor.gdtFO.Select("Controller = " + intCo + " AND FO = " + intFo).FirstOrDefault
+            Dim rowFO = client.gdtFO.Select("Controller = " + intCo + " AND FO = " + intFo).FirstOrDefault
             If IsNothing(rowFO) Then
                 Return New ACCommandResult(False, Resources.OutputNotFound + intCo + "/" + intFo)
             End If
 
             Dim intRedBr = CInt(rowFO("RedBr"))
             ' Permission is checked by the row's RedBr, not by the controller and output numbers.
-            If monitor.glistNoControlOutpus.Contains(intRedBr) Then
+            If client.glistNoControlOutpus.Contains(intRedBr) Then
                 Return New ACCommandResult(False, Resources.OperatorNoPermissionOutput + rowFO("Name").ToString)
             End If
 
-            monitor.glistMessageForServer.Clear()
-            monitor.glistMessageForServer.Add(&H6)
+            client.glistMessageForServer.Clear()
+            client.glistMessageForServer.Add(&H6)
             ' The command name is checked only after the permission checks. An unknown command
             ' returns with &H6 already in the buffer, which the next command clears.
             If command Like "Enable Output #" Then
-                monitor.glistMessageForServer.Add(CByte(&H10))
+                client.glistMessageForServer.Add(CByte(&H10))
             ElseIf command Like "Disable Output #" Then
-                monitor.glistMessageForServer.Add(CByte(&H11))
+                client.glistMessageForServer.Add(CByte(&H11))
             ElseIf command Like "Activate Output #" Then
-                monitor.glistMessageForServer.Add(CByte(&HF))
+                client.glistMessageForServer.Add(CByte(&HF))
             Else
                 Return New ACCommandResult(False, Resources.UnknownCommand + command)
             End If
-            monitor.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intRedBr))
-            If Not monitor.fnSendCommandToServer Then
+            client.glistMessageForServer.AddRange(System.BitConverter.GetBytes(intRedBr))
+            If Not client.fnSendCommandToServer Then
                 Return New ACCommandResult(False, "Error sending output command")
             End If
 

@@ -175,12 +175,12 @@ Namespace Managers
             Dim ev As VideoOS.Platform.AccessControl.Plugin.ACEvent
             Dim evList As List(Of VideoOS.Platform.AccessControl.Plugin.ACEvent)
 
-            Dim OperatorID As String
+            Dim CredentialHolderID As String
 
             ' A zero user means none, so no operator trigger is attached.
             If Not User = 0 Then
-                OperatorID = "U" & User.ToString
-                Triggeri.Add(OperatorID)
+                CredentialHolderID = "U" & User.ToString
+                Triggeri.Add(CredentialHolderID)
             End If
 
             ' A zero card number adds no card properties. When properties are added, the card name

@@ -160,23 +160,23 @@ Namespace Plugin
 		''' five handled below are ignored.
 		''' </summary>
 		Public Overrides Sub SetProperties(properties As IEnumerable(Of ACProperty))
-			For Each property1 In properties
-				Select Case property1.Key
+			For Each setting In properties
+				Select Case setting.Key
                     Case "ACAddress"
-                        _configurationManager.Address = property1.Value
+                        _configurationManager.Address = setting.Value
                     Case "ACPort"
                         Dim prt As Integer = _configurationManager.Port
-                        If Not Int32.TryParse(property1.Value, prt) Then prt = _configurationManager.Port
+                        If Not Int32.TryParse(setting.Value, prt) Then prt = _configurationManager.Port
                         _configurationManager.Port = prt
                     Case "ACUser"
-                        _configurationManager.AdminUser = property1.Value 
+                        _configurationManager.AdminUser = setting.Value 
                     Case "ACPassword"
-                        _configurationManager.AdminPassword = property1.Value
+                        _configurationManager.AdminPassword = setting.Value
                     ' No range check happens here; the 10 to 1000 limit for the polling period
                     ' exists only in the plug-in's ValidateProperties.
                     Case "ACEventPollingPeriod"
                         Dim per As Integer = _configurationManager.EventPollingPeriodMs
-                        If Not Int32.TryParse(property1.Value, per) Then per = _configurationManager.EventPollingPeriodMs
+                        If Not Int32.TryParse(setting.Value, per) Then per = _configurationManager.EventPollingPeriodMs
                         _configurationManager.EventPollingPeriodMs = per
                 End Select
 			Next

@@ -1003,9 +1003,9 @@ Namespace Plugin
 
         End Function
 
-        Public Function ConvertByteToBoolean(str As Byte) As Boolean
+        Public Function ConvertByteToBoolean(value As Byte) As Boolean
 
-            Return str <> 0
+            Return value <> 0
 
         End Function
 

@@ -114,32 +114,32 @@ Namespace Plugin
         ''' </summary>
         Public Overrides Function ValidateProperties(properties As IEnumerable(Of ACProperty)) As ACPropertyValidationResult
             'check for mandatory fields
-            For Each property1 In properties
+            For Each setting In properties
                 Dim definitionToValidate As ACPropertyDefinition = Nothing
 
                 ' The first definition whose key matches exactly is used, and String.Equals
                 ' compares case-sensitively.
                 For Each definition In _propertyDefinitions
-                    If definition.Key.Equals(property1.Key) Then
+                    If definition.Key.Equals(setting.Key) Then
                         definitionToValidate = definition
                         Exit For
                     End If
                 Next
 
                 If definitionToValidate IsNot Nothing Then
-                    Select Case property1.Key
+                    Select Case setting.Key
                         Case "ACAddress", "ACUser", "ACPassword"
                             ' Whitespace-only values count as empty, so "  " is rejected like "".
-                            If String.IsNullOrWhiteSpace(property1.Value) Then
-                                Return New ACPropertyValidationResult(property1.Key, definitionToValidate.DisplayName & Resources.EmptyUserNameMessage)
+                            If String.IsNullOrWhiteSpace(setting.Value) Then
+                                Return New ACPropertyValidationResult(setting.Key, definitionToValidate.DisplayName & Resources.EmptyUserNameMessage)
                             End If
                         Case "ACEventPollingPeriod"
                             Dim evPeriod As Integer = 0
                             ' Accepts whole numbers from 10 to 1000 inclusive. For example, "10"
                             ' and "1000" pass, while "9", "1001", "10.5" and values too large for
                             ' Integer fail. The default "10" is the lowest accepted value.
-                            if Not Integer.TryParse(property1.Value, evPeriod) OrElse evPeriod < 10 OrElse evPeriod > 1000 Then
-                                Return New ACPropertyValidationResult(property1.Key, definitionToValidate.DisplayName & Resources.WrongPullingPeriodMessage)
+                            if Not Integer.TryParse(setting.Value, evPeriod) OrElse evPeriod < 10 OrElse evPeriod > 1000 Then
+                                Return New ACPropertyValidationResult(setting.Key, definitionToValidate.DisplayName & Resources.WrongPullingPeriodMessage)
                             End If
                     End Select
                 End If

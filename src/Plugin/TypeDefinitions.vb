@@ -40,19 +40,19 @@ Namespace Plugin
         ''' </summary>
         Friend Shared ReadOnly Property ServerEventTypes As IEnumerable(Of ACEventType)
             Get
-                Dim msp As New List(Of ACEventType)()
+                Dim eventTypes As New List(Of ACEventType)()
                 ' The three connection events reuse the key text of the state names only in part;
                 ' their keys stand apart from the state keys below.
-                msp.Add(New ACEventType("MELNEZO_SystemConnecting", Resources.Event_ServerConnecting, "", Properties.Empty, Categories.Empty))
-                msp.Add(New ACEventType("MELNEZO_SystemConnected", Resources.Event_ServerConnected, "", Properties.Empty, Categories.Empty))
-                msp.Add(New ACEventType("MELNEZO_SystemDisconnected", Resources.Event_ServerDisconnected, "", Properties.Empty, Categories.Empty))
-                msp.Add(New ACEventType("SystemConfigurationChanged", Resources.SystemConfigurationChanged, "", Properties.Empty, Categories.Empty))
+                eventTypes.Add(New ACEventType("MELNEZO_SystemConnecting", Resources.Event_ServerConnecting, "", Properties.Empty, Categories.Empty))
+                eventTypes.Add(New ACEventType("MELNEZO_SystemConnected", Resources.Event_ServerConnected, "", Properties.Empty, Categories.Empty))
+                eventTypes.Add(New ACEventType("MELNEZO_SystemDisconnected", Resources.Event_ServerDisconnected, "", Properties.Empty, Categories.Empty))
+                eventTypes.Add(New ACEventType("SystemConfigurationChanged", Resources.SystemConfigurationChanged, "", Properties.Empty, Categories.Empty))
                 ' This is the only server event with a category; the others pass Categories.Empty
                 ' and so carry none of the built-in alarm, warning or access categories.
-                msp.Add(New ACEventType("HardwareCommunicationStopped", Resources.HardwareCommunicationStopped, "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
-                msp.Add(New ACEventType("HardwareCommunicationStarted", Resources.HardwareCommunicationStarted, "", Properties.Empty, Categories.Empty))
+                eventTypes.Add(New ACEventType("HardwareCommunicationStopped", Resources.HardwareCommunicationStopped, "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("HardwareCommunicationStarted", Resources.HardwareCommunicationStarted, "", Properties.Empty, Categories.Empty))
 
-                Return msp
+                Return eventTypes
             End Get
         End Property
 
@@ -100,32 +100,32 @@ Namespace Plugin
         ''' </summary>
         Friend Shared ReadOnly Property DoorEventTypes As ACEventType()
             Get
-                Dim msp As New List(Of ACEventType)()
+                Dim eventTypes As New List(Of ACEventType)()
                 ' Here (128).ToString(), the bare & of an Integer below and CByte(...) further
                 ' down all yield the same key text, so 128 gives "Event128".
-                msp.Add(New ACEventType("Event" & (128).ToString(), Resources.Event128, ACBuiltInIconKeys.DoorOpen, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                msp.Add(New ACEventType("Event" & (129).ToString(), Resources.Event129, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & (128).ToString(), Resources.Event128, ACBuiltInIconKeys.DoorOpen, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & (129).ToString(), Resources.Event129, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
                 ' VB's & converts the Integer to its decimal text before joining, so no ToString
                 ' call is needed.
-                msp.Add(New ACEventType("Event" & 130, Resources.Event130, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
-                msp.Add(New ACEventType("Event" & 131, Resources.Event131, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                msp.Add(New ACEventType("Event" & 133, Resources.Event133, ACBuiltInIconKeys.DoorClosed, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                msp.Add(New ACEventType("Event" & 136, Resources.Event136, ACBuiltInIconKeys.Door, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                msp.Add(New ACEventType("Event" & 137, Resources.Event137, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
-                msp.Add(New ACEventType("Event" & 138, Resources.Event138, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("Event" & 130, Resources.Event130, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("Event" & 131, Resources.Event131, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & 133, Resources.Event133, ACBuiltInIconKeys.DoorClosed, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 136, Resources.Event136, ACBuiltInIconKeys.Door, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 137, Resources.Event137, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("Event" & 138, Resources.Event138, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
                 ' The key, not its place in the array, ties this entry to Event132's resource, so
                 ' its position after 138 does not change its meaning.
-                msp.Add(New ACEventType("Event" & 132, Resources.Event132, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 132, Resources.Event132, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
                 ' CByte only holds 0 to 255, so a constant above 255 here would not compile. The
                 ' text it gives is the same as with an Integer.
-                msp.Add(New ACEventType("Event" & CByte(150).ToString(), Resources.Event150, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                msp.Add(New ACEventType("Event" & CByte(151).ToString(), Resources.Event151, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                msp.Add(New ACEventType("Event" & CByte(152), Resources.Event152, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("Event" & CByte(150).ToString(), Resources.Event150, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & CByte(151).ToString(), Resources.Event151, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & CByte(152), Resources.Event152, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
                 ' Event153 and Event129, Event131 and Event151 are the door alarms; each pairs an
                 ' alarm category with a locked or unlocked icon as listed.
-                msp.Add(New ACEventType("Event" & CByte(153), Resources.Event153, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                msp.Add(New ACEventType("Event" & CByte(154), Resources.Event154, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                Return msp.ToArray()
+                eventTypes.Add(New ACEventType("Event" & CByte(153), Resources.Event153, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & CByte(154), Resources.Event154, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                Return eventTypes.ToArray()
             End Get
         End Property
 
