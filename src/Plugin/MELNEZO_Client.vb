@@ -5,7 +5,6 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.IO
 Imports System.Net.Sockets
 Imports System.Threading
-Imports VideoOS.Platform.AccessControl.PlugIns
 Imports VideoOS.Platform.AccessControl.Controls
 
 Namespace Plugin
@@ -259,7 +258,6 @@ Namespace Plugin
                 intEventO = arrEventFromServer(15)
 
                 Dim drControler As DataRow
-                Dim intRedBr As String = arrEventFromServer(36) + arrEventFromServer(37) * 256
 
                 Dim dtmDataVremeNastan As New DateTime(arrEventFromServer(1) + 2000,
                                                        arrEventFromServer(2),
@@ -287,7 +285,6 @@ Namespace Plugin
                     Select Case intEventO
                         Case 30, 40 To 63, 3, 4
 
-                            Dim strExtra As String = ""
                             Dim drUsers As DataRow = gdtUsers.Rows.Find(intUserO)
                             Dim drReader As DataRow = gdtReaders.Rows.Find(intReaderO)
 
@@ -495,11 +492,7 @@ Namespace Plugin
 
             Try
 
-                Dim selection As Byte
-
-                selection = arrEventFromServer(1)
-
-                Select Case selection
+                Select Case arrEventFromServer(1)
                     Case 2
 
                         Dim data() As Byte
@@ -535,11 +528,7 @@ Namespace Plugin
 
             Try
 
-                Dim selection As Byte
-
-                selection = arrEventFromServer(1)
-
-                Select Case selection
+                Select Case arrEventFromServer(1)
                     Case 2
 
                         Dim data() As Byte
@@ -639,12 +628,9 @@ Namespace Plugin
 
             Try
 
-                Dim selection As Byte
                 Dim intRedBr As Integer
 
-                selection = arrEventFromServer(1)
-
-                Select Case selection
+                Select Case arrEventFromServer(1)
                     Case 2
 
                         Dim data() As Byte
@@ -695,11 +681,10 @@ Namespace Plugin
 
         End Sub
 
-        Private Sub subObrabotiPortalsControllersStatus(arrEventFromSrv() As Byte)
+        Private Sub subObrabotiPortalsControllersStatus(arrDataEventsFromServer() As Byte)
 
             Try
 
-                Dim arrDataEventsFromServer() As Byte = arrEventFromSrv
                 Dim intCountPortal As Integer = 0
                 Dim intCountControler As Integer = 0
                 Dim intDatarRowSize As Integer = 0

@@ -101,12 +101,8 @@ Namespace Plugin
         Friend Shared ReadOnly Property DoorEventTypes As ACEventType()
             Get
                 Dim eventTypes As New List(Of ACEventType)()
-                ' Here (128).ToString(), the bare & of an Integer below and CByte(...) further
-                ' down all yield the same key text, so 128 gives "Event128".
-                eventTypes.Add(New ACEventType("Event" & (128).ToString(), Resources.Event128, ACBuiltInIconKeys.DoorOpen, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                eventTypes.Add(New ACEventType("Event" & (129).ToString(), Resources.Event129, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                ' VB's & converts the Integer to its decimal text before joining, so no ToString
-                ' call is needed.
+                eventTypes.Add(New ACEventType("Event" & 128, Resources.Event128, ACBuiltInIconKeys.DoorOpen, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 129, Resources.Event129, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
                 eventTypes.Add(New ACEventType("Event" & 130, Resources.Event130, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
                 eventTypes.Add(New ACEventType("Event" & 131, Resources.Event131, ACBuiltInIconKeys.DoorOpenLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
                 eventTypes.Add(New ACEventType("Event" & 133, Resources.Event133, ACBuiltInIconKeys.DoorClosed, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
@@ -116,15 +112,13 @@ Namespace Plugin
                 ' The key, not its place in the array, ties this entry to Event132's resource, so
                 ' its position after 138 does not change its meaning.
                 eventTypes.Add(New ACEventType("Event" & 132, Resources.Event132, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                ' CByte only holds 0 to 255, so a constant above 255 here would not compile. The
-                ' text it gives is the same as with an Integer.
-                eventTypes.Add(New ACEventType("Event" & CByte(150).ToString(), Resources.Event150, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
-                eventTypes.Add(New ACEventType("Event" & CByte(151).ToString(), Resources.Event151, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                eventTypes.Add(New ACEventType("Event" & CByte(152), Resources.Event152, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
+                eventTypes.Add(New ACEventType("Event" & 150, Resources.Event150, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 151, Resources.Event151, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & 152, Resources.Event152, ACBuiltInIconKeys.DoorClosedUnlocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}))
                 ' Event153 and Event129, Event131 and Event151 are the door alarms; each pairs an
                 ' alarm category with a locked or unlocked icon as listed.
-                eventTypes.Add(New ACEventType("Event" & CByte(153), Resources.Event153, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
-                eventTypes.Add(New ACEventType("Event" & CByte(154), Resources.Event154, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
+                eventTypes.Add(New ACEventType("Event" & 153, Resources.Event153, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Alarm}))
+                eventTypes.Add(New ACEventType("Event" & 154, Resources.Event154, ACBuiltInIconKeys.DoorClosedLocked, Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}))
                 Return eventTypes.ToArray()
             End Get
         End Property
@@ -140,29 +134,29 @@ Namespace Plugin
                 ' Events 40 to 50 count as access granted and 51 to 63 as access denied, except
                 ' Event57, which is Ignore.
                 Return {
-                    New ACEventType("Event" & 30, Resources.ResourceManager.GetString("Event" & (30).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}),
-                    New ACEventType("Event" & 40, Resources.ResourceManager.GetString("Event" & (40).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 41, Resources.ResourceManager.GetString("Event" & (41).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 42, Resources.ResourceManager.GetString("Event" & (42).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 43, Resources.ResourceManager.GetString("Event" & (43).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 45, Resources.ResourceManager.GetString("Event" & (45).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 46, Resources.ResourceManager.GetString("Event" & (46).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 47, Resources.ResourceManager.GetString("Event" & (47).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 48, Resources.ResourceManager.GetString("Event" & (48).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 50, Resources.ResourceManager.GetString("Event" & (50).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
-                    New ACEventType("Event" & 51, Resources.ResourceManager.GetString("Event" & (51).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 52, Resources.ResourceManager.GetString("Event" & (52).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 53, Resources.ResourceManager.GetString("Event" & (53).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 54, Resources.ResourceManager.GetString("Event" & (54).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 55, Resources.ResourceManager.GetString("Event" & (55).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 56, Resources.ResourceManager.GetString("Event" & (56).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 57, Resources.ResourceManager.GetString("Event" & (57).ToString()), "", New ACProperty() {New ACProperty(Resources.Property_CardNr, String.Empty), New ACProperty(Resources.Property_Card, String.Empty)}, New String() {ACBuiltInEventTypeCategories.Ignore}),
-                    New ACEventType("Event" & 58, Resources.ResourceManager.GetString("Event" & (58).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 59, Resources.ResourceManager.GetString("Event" & (59).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 60, Resources.ResourceManager.GetString("Event" & (60).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 61, Resources.ResourceManager.GetString("Event" & (61).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 62, Resources.ResourceManager.GetString("Event" & (62).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
-                    New ACEventType("Event" & 63, Resources.ResourceManager.GetString("Event" & (63).ToString()), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 30, Resources.ResourceManager.GetString("Event" & 30), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}),
+                    New ACEventType("Event" & 40, Resources.ResourceManager.GetString("Event" & 40), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 41, Resources.ResourceManager.GetString("Event" & 41), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 42, Resources.ResourceManager.GetString("Event" & 42), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 43, Resources.ResourceManager.GetString("Event" & 43), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 45, Resources.ResourceManager.GetString("Event" & 45), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 46, Resources.ResourceManager.GetString("Event" & 46), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 47, Resources.ResourceManager.GetString("Event" & 47), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 48, Resources.ResourceManager.GetString("Event" & 48), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 50, Resources.ResourceManager.GetString("Event" & 50), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessGranted}),
+                    New ACEventType("Event" & 51, Resources.ResourceManager.GetString("Event" & 51), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 52, Resources.ResourceManager.GetString("Event" & 52), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 53, Resources.ResourceManager.GetString("Event" & 53), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 54, Resources.ResourceManager.GetString("Event" & 54), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 55, Resources.ResourceManager.GetString("Event" & 55), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 56, Resources.ResourceManager.GetString("Event" & 56), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 57, Resources.ResourceManager.GetString("Event" & 57), "", New ACProperty() {New ACProperty(Resources.Property_CardNr, String.Empty), New ACProperty(Resources.Property_Card, String.Empty)}, New String() {ACBuiltInEventTypeCategories.Ignore}),
+                    New ACEventType("Event" & 58, Resources.ResourceManager.GetString("Event" & 58), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 59, Resources.ResourceManager.GetString("Event" & 59), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 60, Resources.ResourceManager.GetString("Event" & 60), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 61, Resources.ResourceManager.GetString("Event" & 61), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 62, Resources.ResourceManager.GetString("Event" & 62), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
+                    New ACEventType("Event" & 63, Resources.ResourceManager.GetString("Event" & 63), "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.CredentialHolderAccessDenied}),
                     New ACEventType("Event3", Resources.Event3, "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}),
                     New ACEventType("Event4", Resources.Event4, "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Ignore}),
                     New ACEventType("Event182", Resources.Event182, "", Properties.Empty, New String() {ACBuiltInEventTypeCategories.Warning}),
