@@ -33,7 +33,7 @@ Public Class ConnectionManager
 
     Public ReadOnly Property IsConnected() As Boolean
         Get
-            Return _connectionState = Managers.ConnectionManager.ConnectionState.Connected
+            Return _connectionState = ConnectionState.Connected
         End Get
     End Property
 
@@ -53,7 +53,7 @@ Public Class ConnectionManager
         If _connectionThread IsNot Nothing Then
             Return
         End If
-        ChangeState(Managers.ConnectionManager.ConnectionState.Connecting)
+        ChangeState(ConnectionState.Connecting)
         _connectionThread = New System.Threading.Thread(AddressOf ConnectionThreadFunction)
         _connectionThread.Name = "MELNEZO ConnectionManager"
         _connectionThread.IsBackground = True
@@ -64,7 +64,7 @@ Public Class ConnectionManager
         ' The state must be Shutdown before Join. The worker only returns when it sees Shutdown,
         ' so joining first would block forever. Join can wait up to about one second because of
         ' the worker's sleep.
-        ChangeState(Managers.ConnectionManager.ConnectionState.Shutdown)
+        ChangeState(ConnectionState.Shutdown)
         If _connectionThread IsNot Nothing Then
             _connectionThread.Join()
             _connectionThread = Nothing
@@ -119,24 +119,20 @@ Public Class ConnectionManager
                         Else
                             'try again in one second
                         End If
-                        Exit Select
                     Case ConnectionState.Connected
 
                         ' Runs on every pass while Connected, so the cache is rebuilt from the
                         ' client's tables about once a second.
                         _system.CredentialHolderManager.Start(_MELNEZO_Client.gdtUsers, _MELNEZO_Client.gdtDepartments)
-                        Exit Select
                     Case ConnectionState.Disconnected
                         ' Disconnected never lasts more than one pass; the next pass starts
                         ' reconnecting.
                         ChangeState(ConnectionState.Reconnecting)
 
-                        Exit Select
                     Case ConnectionState.Disconnecting
                         InternalDisconnect()
 
                         ChangeState(ConnectionState.Disconnected)
-                        Exit Select
                     Case ConnectionState.Reconnecting
                         InternalDisconnect()
                         If (ConnectToServer()) Then
@@ -144,7 +140,6 @@ Public Class ConnectionManager
                         Else
                             'try again in one second
                         End If
-                        Exit Select
                     Case ConnectionState.Shutdown
                         InternalDisconnect()
                         Return
@@ -200,7 +195,7 @@ Public Class ConnectionManager
         ' Only flags the state. The worker thread does the actual reconnect on its next pass.
         ChangeState(ConnectionState.Reconnecting)
 
-        Debug.WriteLine("_demoClient_Disconnected ")
+        Debug.WriteLine("MELNEZO_Client disconnected")
     End Sub
 
     Friend Function ExecuteDoorCommand(doorId As String, command As String) As ACCommandResult
