@@ -98,10 +98,10 @@ Namespace Plugin
             _system.StateManager.SetServerOnline(_system.ConfigurationManager.ServerItem)
 
             glistMessageForServer.Clear()
-            glistMessageForServer.Add(1)
-            glistMessageForServer.Add(59)
+            glistMessageForServer.Add(CommandForItem.Portal)
+            glistMessageForServer.Add(ClientRequest.Portals_Controllers_Online_Status)
             fnSendCommandToServer()
-            lngBeaconTimer = Now.Ticks + 300000000 '30sec timeout
+            lngBeaconTimer = Now.Ticks + lngBeaconWaitTime '30sec timeout
 
             While Not _isStopped
 
@@ -147,7 +147,7 @@ Namespace Plugin
                     If intEvents_Tick > 1 Then
                         Do
                             intEvents_Tick -= 1
-                        Loop Until (intEvents_Tick = 0 OrElse streamEvents.ReadByte = 33)
+                        Loop Until (intEvents_Tick = 0 OrElse streamEvents.ReadByte = gStartByte)
 
                         If (intEvents_Tick > 0) Then
 
@@ -188,29 +188,29 @@ Namespace Plugin
                                         Array.Resize(arrEventFromServer, intMessageLength)
                                         streamEvents.Read(arrEventFromServer, 0, intMessageLength)
 
-                                        If streamEvents.ReadByte = 10 Then
+                                        If streamEvents.ReadByte = EndMessageByte Then
 
-                                            lngBeaconTimer = Now.Ticks + 300000000 '30sec timeout
+                                            lngBeaconTimer = Now.Ticks + lngBeaconWaitTime '30sec timeout
 
                                             arrEventFromServer = fnDecrypt(arrEventFromServer, AESKey)
 
                                             Select Case arrEventFromServer(0)
 
-                                                Case 255
+                                                Case CommandForItem.HardwareEvents
                                                     subObrabotiPodatoci()
-                                                Case 1
+                                                Case CommandForItem.Portal
                                                     subObrabotiPortal()
-                                                Case 2
+                                                Case CommandForItem.Controller
                                                     subObrabotiControler()
-                                                Case 3
+                                                Case CommandForItem.Door
                                                     subObrabotiDoor()
-                                                Case 4
+                                                Case CommandForItem.Reader
                                                     subObrabotiReader()
-                                                Case 115
+                                                Case CommandForItem.User
                                                     subObrabotiUser()
-                                                Case 130
+                                                Case CommandForItem.Operators
                                                     subObrabotiOperator()
-                                                Case 253
+                                                Case CommandForItem.HardwareCommunication
                                                     subObrabotiHardwareCommunication()
                                             End Select
 
@@ -416,17 +416,17 @@ Namespace Plugin
             Try
 
                 Select Case arrEventFromServer(1)
-                    Case 33
+                    Case ServerResponse.Portal_Offline
 
                         gintPortal = BitConverter.ToInt32(arrEventFromServer, 2)
 
                         For Each drKontroler As DataRow In gdtControlers.Rows
                             If CInt(drKontroler.Item("Portal")) = gintPortal Then
-                                _system.EventManager.subCreateControllerOnlineEvent(31, drKontroler.Item("RedBr"))
+                                _system.EventManager.subCreateControllerOnlineEvent(ServerResponse.EWS_Offline, drKontroler.Item("RedBr"))
                             End If
                         Next
 
-                    Case 34
+                    Case ServerResponse.Portals_Controllers_Status
                         subObrabotiPortalsControllersStatus(arrEventFromServer)
                 End Select
 
@@ -444,10 +444,10 @@ Namespace Plugin
 
                 Select Case arrEventFromServer(1)
 
-                    Case 1
+                    Case ServerResponse.Added
                         _system.EventManager.subCreateSystemConfigurationChangedEvent()
 
-                    Case 2
+                    Case ServerResponse.Edited
 
                         If fnHasChangesInEWS(arrEventFromServer) Then
 
@@ -455,7 +455,7 @@ Namespace Plugin
 
                         End If
 
-                    Case 3
+                    Case ServerResponse.Deleted
                         Dim drKontroler As DataRow
 
                         intRedBr = 0
@@ -470,7 +470,7 @@ Namespace Plugin
                         End If
 
 
-                    Case 30, 31 'state change
+                    Case ServerResponse.EWS_Online, ServerResponse.EWS_Offline 'state change
                         intRedBr = BitConverter.ToInt32(arrEventFromServer, 2)
                         Dim drKontroler As DataRow = gdtControlers.Rows.Find(intRedBr)
                         If Not (IsNothing(drKontroler)) Then
@@ -493,7 +493,7 @@ Namespace Plugin
             Try
 
                 Select Case arrEventFromServer(1)
-                    Case 2
+                    Case ServerResponse.Edited
 
                         Dim data() As Byte
                         inDataRowSize = arrEventFromServer(6) + (CInt(arrEventFromServer(7)) << 8)
@@ -529,7 +529,7 @@ Namespace Plugin
             Try
 
                 Select Case arrEventFromServer(1)
-                    Case 2
+                    Case ServerResponse.Edited
 
                         Dim data() As Byte
                         inDataRowSize = arrEventFromServer(6) + (CInt(arrEventFromServer(7)) << 8)
@@ -565,7 +565,7 @@ Namespace Plugin
             Try
                 Select Case arrEventFromServer(1)
 
-                    Case 2
+                    Case ServerResponse.Edited
 
                         Dim data() As Byte
                         inDataRowSize = arrEventFromServer(6) + (CInt(arrEventFromServer(7)) << 8)
@@ -588,7 +588,7 @@ Namespace Plugin
 
                         End If
 
-                    Case 1
+                    Case ServerResponse.Added
 
                         Dim data() As Byte
                         inDataRowSize = arrEventFromServer(6) + (CInt(arrEventFromServer(7)) << 8)
@@ -605,7 +605,7 @@ Namespace Plugin
 
                         End If
 
-                    Case 3
+                    Case ServerResponse.Deleted
 
                         Dim intRedBr As Integer = BitConverter.ToInt32(arrEventFromServer, 6)
                         Dim drOld As DataRow = gdtUsers.Rows.Find(intRedBr)
@@ -631,7 +631,7 @@ Namespace Plugin
                 Dim intRedBr As Integer
 
                 Select Case arrEventFromServer(1)
-                    Case 2
+                    Case ServerResponse.Edited
 
                         Dim data() As Byte
                         inDataRowSize = arrEventFromServer(6) + (CInt(arrEventFromServer(7)) << 8)
@@ -672,7 +672,7 @@ Namespace Plugin
             Try
 
                 Select Case arrEventFromServer(1)
-                    Case 85, 86
+                    Case ClientRequest.HardwareCommunication_START, ClientRequest.HardwareCommunication_STOP
                         _system.EventManager.subCreateSystemHerdwareCommunicationChangedEvent(arrEventFromServer(1))
                 End Select
 
@@ -766,7 +766,7 @@ Namespace Plugin
                             Dim soController As DoorControllerItem = _system.ConfigurationManager.LookupItem(Of DoorControllerItem)("C" & intRedBr.ToString)
                             If (soController IsNot Nothing) Then
                                 Select Case arrDataEventsFromServer(intIndex + 4)
-                                    Case 30
+                                    Case ServerResponse.EWS_Online
                                         _system.StateManager.SetDoorControllerOnline(soController)
                                     Case Else
                                         _system.StateManager.SetDoorControllerOffline(soController)
@@ -803,8 +803,8 @@ Namespace Plugin
 
             data = fnEncrypt(data.ToArray, AesKey).ToList
             data.InsertRange(0, BitConverter.GetBytes(data.Count))
-            data.Insert(0, 33)
-            data.Add(10)
+            data.Insert(0, gStartByte)
+            data.Add(EndMessageByte)
 
             Return data
 
@@ -1099,7 +1099,7 @@ Namespace Plugin
 
                 subFillHideLists(adminUser)
 
-                lngBeaconTimer = Now.Ticks + 300000000 '30sec timeout
+                lngBeaconTimer = Now.Ticks + lngBeaconWaitTime '30sec timeout
 
                 _system.StateManager.SetServerOffline(_system.ConfigurationManager.ServerItem)
 
@@ -1191,8 +1191,8 @@ Namespace Plugin
             Try
 
                 glistMessageForServer.Clear()
-                glistMessageForServer.Add(0)
-                glistMessageForServer.Add(28)
+                glistMessageForServer.Add(CommandForItem.Connection)
+                glistMessageForServer.Add(ClientRequest.ClientCredentials)
 
                 Dim arrUser() As Byte = System.Text.Encoding.UTF8.GetBytes(adminUser)
                 glistMessageForServer.Add(CByte(arrUser.Length))
@@ -1226,7 +1226,7 @@ Namespace Plugin
                     Return False
                 End If
 
-                If streamEvents.ReadByte = 33 Then
+                If streamEvents.ReadByte = gStartByte Then
 
                     streamEvents.Read(arrMessageLength, 0, 4)
                     intMessageLength = BitConverter.ToInt32(arrMessageLength, 0)
@@ -1240,21 +1240,21 @@ Namespace Plugin
                             Array.Resize(arrEventFromServer, intMessageLength)
                             streamEvents.Read(arrEventFromServer, 0, intMessageLength)
 
-                            If streamEvents.ReadByte = 10 Then
+                            If streamEvents.ReadByte = EndMessageByte Then
 
                                 arrEventFromServer = fnDecrypt(arrEventFromServer, Varijabli.AES_KEY_Predefined)
 
-                                If arrEventFromServer(0) = 0 Then
+                                If arrEventFromServer(0) = CommandForItem.Connection Then
 
                                     Select Case arrEventFromServer(1)
-                                        Case 12
+                                        Case ServerResponse.IncorectOperatorNameOrPassword
                                             Return False
-                                        Case 11
+                                        Case ServerResponse.AlreadyConnectedToServer
                                             Return False
-                                        Case 10
+                                        Case ServerResponse.ConnectedToServer
                                             Array.ConstrainedCopy(arrEventFromServer, 2, AESKey, 0, 16)
                                             gintPortLargeData = BitConverter.ToInt32(arrEventFromServer, 18)
-                                        Case 13
+                                        Case ServerResponse.VersionMismatch
                                             Return False
                                         Case 14
                                             Return False
@@ -1332,13 +1332,13 @@ Namespace Plugin
 
                     Select Case intTable
 
-                        Case 2, 3, 4, 5, 6, 8, 11, 17
+                        Case ClientRequest.dtControllers, ClientRequest.dtDepartment, ClientRequest.dtDoors, ClientRequest.dtFI, ClientRequest.dtFO, ClientRequest.dtOperators, ClientRequest.dtReaders, ClientRequest.dtUsers
 
                             glistMessageForServer.Clear()
-                            glistMessageForServer.Add(20)
+                            glistMessageForServer.Add(CommandForItem.Datatable)
                             glistMessageForServer.Add(CByte(intTable))
 
-                            If intTable = 17 Then
+                            If intTable = ClientRequest.dtUsers Then
                                 glistMessageForServer.AddRange(BitConverter.GetBytes(0))
                             End If
 
@@ -1383,7 +1383,7 @@ Namespace Plugin
                     Return False
                 End If
 
-                If streamLargeData.ReadByte = 33 Then
+                If streamLargeData.ReadByte = gStartByte Then
 
                     streamLargeData.Read(arrMessageLengthLargeData, 0, 4)
                     intMessageLengthLargeData = BitConverter.ToInt32(arrMessageLengthLargeData, 0)
@@ -1413,12 +1413,12 @@ Namespace Plugin
                             Array.Resize(arrEventFromServerLargeData, intMessageLengthLargeData)
                             streamLargeData.Read(arrEventFromServerLargeData, 0, intMessageLengthLargeData)
 
-                            If streamLargeData.ReadByte = 10 Then
+                            If streamLargeData.ReadByte = EndMessageByte Then
 
                                 arrEventFromServerLargeData = fnDecrypt(arrEventFromServerLargeData, AESKey)
 
                                 Select Case arrEventFromServerLargeData(0)
-                                    Case 20
+                                    Case CommandForItem.Datatable
                                         Return fnObrabotiDatatableRecieved()
                                 End Select
 
@@ -1455,21 +1455,21 @@ Namespace Plugin
                 If Not IsNothing(dtTable) Then
 
                     Select Case intTable
-                        Case 2
+                        Case ClientRequest.dtControllers
                             gdtControlers = dtTable
-                        Case 3
+                        Case ClientRequest.dtDepartment
                             gdtDepartments = dtTable
-                        Case 4
+                        Case ClientRequest.dtDoors
                             gdtDoors = dtTable
-                        Case 5
+                        Case ClientRequest.dtFI
                             gdtFI = dtTable
-                        Case 6
+                        Case ClientRequest.dtFO
                             gdtFO = dtTable
-                        Case 8
+                        Case ClientRequest.dtOperators
                             gdtOperators = dtTable
-                        Case 11
+                        Case ClientRequest.dtReaders
                             gdtReaders = dtTable
-                        Case 17
+                        Case ClientRequest.dtUsers
                             gdtUsers = dtTable
                         Case Else
                             dtTable = Nothing
@@ -1515,8 +1515,8 @@ Namespace Plugin
             End If
 
             glistMessageForServer.Clear()
-            glistMessageForServer.Add(0)
-            glistMessageForServer.Add(56)
+            glistMessageForServer.Add(CommandForItem.Connection)
+            glistMessageForServer.Add(ClientRequest.DisconnectFromServer)
             fnSendCommandToServer()
 
             Threading.Thread.Sleep(100)
