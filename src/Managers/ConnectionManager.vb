@@ -225,7 +225,7 @@ Public Class ConnectionManager
             ' The buffer is shared and reused, so it is cleared first. Leftover bytes from an
             ' earlier or abandoned command are never sent.
             client.glistMessageForServer.Clear()
-            client.glistMessageForServer.Add(&H3)
+            client.glistMessageForServer.Add(CommandForItem.Door)
             ' Characters 8 and 9 of the command are parsed as the command byte. The message is 1 +
             ' 1 + 4 = 6 bytes, with the door id in the machine's byte order.
             client.glistMessageForServer.Add(CByte(Mid(command, 8, 2)))
@@ -272,15 +272,15 @@ Public Class ConnectionManager
             End If
 
             client.glistMessageForServer.Clear()
-            client.glistMessageForServer.Add(&H6)
+            client.glistMessageForServer.Add(CommandForItem.Output)
             ' The command name is checked only after the permission checks. An unknown command
-            ' returns with &H6 already in the buffer, which the next command clears.
+            ' returns with the output code already in the buffer, which the next command clears.
             If command Like "Enable Output #" Then
-                client.glistMessageForServer.Add(CByte(&H10))
+                client.glistMessageForServer.Add(ClientRequest.OutputEnable)
             ElseIf command Like "Disable Output #" Then
-                client.glistMessageForServer.Add(CByte(&H11))
+                client.glistMessageForServer.Add(ClientRequest.OutputDisable)
             ElseIf command Like "Activate Output #" Then
-                client.glistMessageForServer.Add(CByte(&HF))
+                client.glistMessageForServer.Add(ClientRequest.OutputActivate)
             Else
                 Return New ACCommandResult(False, Resources.UnknownCommand + command)
             End If

@@ -119,9 +119,9 @@ Public Class CredentialHolderManager
     End Property
 
     Public Sub UpdateCredentialHolder(intUser As Integer, rowUser As DataRow, ByVal dtDepartments As DataTable, Nastan As Byte)
-        ' Nastan 2 replaces, 1 adds and 3 removes; any other value is ignored. In case 1, Add
-        ' throws if the key already exists.
-        If Nastan = 2 Then
+        ' Edited replaces, Added adds and Deleted removes; any other value is ignored. When
+        ' added, Add throws if the key already exists.
+        If Nastan = ServerResponse.Edited Then
             Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
             Dim holder As ACCredentialHolder
             _credentialCacheLock.EnterWriteLock()
@@ -133,7 +133,7 @@ Public Class CredentialHolderManager
                 _credentialCacheLock.ExitWriteLock()
             End Try
             FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
-        ElseIf Nastan = 1 Then
+        ElseIf Nastan = ServerResponse.Added Then
             Dim usserKey = String.Concat("U"c, rowUser("RedBr").ToString())
             Dim holder = fnCredentialHolderFromRow(rowUser, dtDepartments)
             _credentialCacheLock.EnterWriteLock()
@@ -143,7 +143,7 @@ Public Class CredentialHolderManager
                 _credentialCacheLock.ExitWriteLock()
             End Try
             FireCredentialHoldersChanged(New List(Of ACCredentialHolder) From {holder})
-        ElseIf Nastan = 3 Then
+        ElseIf Nastan = ServerResponse.Deleted Then
             ' Removal uses intUser, not the row, so that case does not read rowUser.
             Dim usserKey = String.Concat("U"c, intUser.ToString())
             _credentialCacheLock.EnterWriteLock()

@@ -333,8 +333,8 @@ Namespace Managers
         End Sub
 
         ''' <summary>
-        ''' Code 31 takes the controller offline and raises Event41001. Code 30 brings it online and
-        ''' raises Event41002. Other codes do nothing. The state is updated before the event is
+        ''' EWS_Offline (31) takes the controller offline and raises Event41001. EWS_Online (30)
+        ''' brings it online and raises Event41002. Other codes do nothing. The state is updated before the event is
         ''' raised, and the event is stamped with local UTC time.
         ''' </summary>
         Public Sub subCreateControllerOnlineEvent(ByVal EventID As Byte, ByVal ControlerID As Integer)
@@ -348,12 +348,12 @@ Namespace Managers
             If cont Is Nothing Then Return
 
             Select Case EventID
-                Case 31 ' veza sa door controllerom prekinuta
+                Case ServerResponse.EWS_Offline ' veza sa door controllerom prekinuta
                     _system.StateManager.SetDoorControllerOffline(cont)
                     state = Resources.Event41001
                     evName = "Event41001"
 
-                Case 30 ' veza sa door controllerom uspostavljena
+                Case ServerResponse.EWS_Online ' veza sa door controllerom uspostavljena
                     _system.StateManager.SetDoorControllerOnline(cont)
                     state = Resources.Event41002
                     evName = "Event41002"
@@ -369,7 +369,7 @@ Namespace Managers
         End Sub
 
         ''' <summary>
-        ''' Only &amp;H55 counts as started. Every other byte is treated as stopped, which also
+        ''' Only HardwareCommunication_START counts as started. Every other byte is treated as stopped, which also
         ''' takes all controllers and their doors offline.
         ''' </summary>
         Public Sub subCreateSystemHerdwareCommunicationChangedEvent(ByVal EventID As Byte)
@@ -378,7 +378,7 @@ Namespace Managers
             Dim state As String
 
             Select Case EventID
-                Case &H55 ' sve pali
+                Case ClientRequest.HardwareCommunication_START ' sve pali
 
                     evName = "HardwareCommunicationStarted"
                     state = Resources.HardwareCommunicationStarted
