@@ -1,4 +1,4 @@
-''' <summary>Job 4 and the operator's permissions (13, 14, 17), each through its own connection.</summary>
+''' <summary>Connecting, reconnecting and disconnecting, and the operator's command permissions and lists, each through its own connection.</summary>
 Public Class ConnectionTests
 
     <Fact>

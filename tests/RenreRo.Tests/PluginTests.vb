@@ -1,7 +1,7 @@
 Imports VideoOS.Platform.AccessControl.Elements
 Imports RenreRo.Plugin
 
-''' <summary>Jobs 1 to 3, and the stored configuration reaching items and states; no server.</summary>
+''' <summary>Loading the plug-in, checking and applying its settings, and the stored configuration reaching items and states; no server.</summary>
 Public Class PluginTests
 
     <Fact>

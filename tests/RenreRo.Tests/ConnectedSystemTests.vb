@@ -1,7 +1,7 @@
 Imports RenreRo.Plugin
 
-''' <summary>Jobs 5 to 16 through one system connected to the stand-in as admin.</summary>
-Public Class JobTests
+''' <summary>Configuration, states, events, commands and credential holders through one system connected to the stand-in as admin.</summary>
+Public Class ConnectedSystemTests
     Implements IClassFixture(Of ConnectedSystem)
 
     Private ReadOnly _server As ConnectedSystem
