@@ -722,11 +722,11 @@ Namespace Plugin
 
                                     Select Case arrDataEventsFromServer(intIndex + 5)
 
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsDoorMode.Blocked
+                                        Case eAcsDoorMode.Blocked
                                             soDoor.Mode = DoorLockMode.Blocked
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsDoorMode.Unlocked
+                                        Case eAcsDoorMode.Unlocked
                                             soDoor.Mode = DoorLockMode.Unlocked
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsDoorMode.Locked
+                                        Case eAcsDoorMode.Locked
                                             soDoor.Mode = DoorLockMode.Locked
                                         Case Else
                                             soDoor.Mode = DoorLockMode.Unknown
@@ -734,11 +734,11 @@ Namespace Plugin
 
                                     Select Case arrDataEventsFromServer(intIndex + 6)
 
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsAlarmStatus.DoorOpenTooLong
+                                        Case eAcsAlarmStatus.DoorOpenTooLong
                                             soDoor.AlarmState = DoorAlarmState.DoorOpenTooLong
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsAlarmStatus.DoorLeftOpen
+                                        Case eAcsAlarmStatus.DoorLeftOpen
                                             soDoor.AlarmState = DoorAlarmState.DoorLeftOpen
-                                        Case VideoOS.Platform.AccessControl.Controls.eAcsAlarmStatus.DoorForcedOpen
+                                        Case eAcsAlarmStatus.DoorForcedOpen
                                             soDoor.AlarmState = DoorAlarmState.DoorForcedOpen
 
                                         Case Else
