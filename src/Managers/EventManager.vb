@@ -334,8 +334,8 @@ Namespace Managers
 
         ''' <summary>
         ''' EWS_Offline (31) takes the controller offline and raises Event41001. EWS_Online (30)
-        ''' brings it online and raises Event41002. Other codes do nothing. The state is updated before the event is
-        ''' raised, and the event is stamped with local UTC time.
+        ''' brings it online and raises Event41002. Other codes do nothing. The state is updated
+        ''' before the event is raised, and the event is stamped with local UTC time.
         ''' </summary>
         Public Sub subCreateControllerOnlineEvent(ByVal EventID As Byte, ByVal ControlerID As Integer)
             Dim message As String
@@ -369,8 +369,8 @@ Namespace Managers
         End Sub
 
         ''' <summary>
-        ''' Only HardwareCommunication_START counts as started. Every other byte is treated as stopped, which also
-        ''' takes all controllers and their doors offline.
+        ''' Only HardwareCommunication_START counts as started. Every other byte is treated as
+        ''' stopped, which also takes all controllers and their doors offline.
         ''' </summary>
         Public Sub subCreateSystemHerdwareCommunicationChangedEvent(ByVal EventID As Byte)
             Dim evName As String
